@@ -1,0 +1,10 @@
+namespace sellario.Classes
+{
+    /// <summary>
+    /// Holds no members.
+    /// </summary>
+    class DirCrawler
+    {
+
+    }
+}
