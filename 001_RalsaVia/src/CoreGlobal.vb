@@ -1,5 +1,10 @@
 Public Module CoreGlobal
     ''' <summary>
+    ''' The shared file, folder and error helpers of the Common library.
+    ''' </summary>
+    Public CoreLogEvent As New Utilities.Common.CoreEventLog()
+
+    ''' <summary>
     ''' 表達回傳值
     ''' Value of Boolean may be: eRET_VAL.OK, eRET_VAL.NOK, eRET_VAL.Ex
     ''' </summary>
