@@ -12,6 +12,8 @@ Module Program
             Application.DoEvents()
             Threading.Thread.Sleep(50)
         Loop
+        ' The dialog's watcher threads still wait to report on this thread, which no longer pumps.
+        Environment.Exit(0)
     End Sub
 
 End Module

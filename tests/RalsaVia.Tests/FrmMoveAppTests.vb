@@ -64,6 +64,17 @@ Public Class FrmMoveAppTests
     End Sub
 
     <Fact>
+    Public Sub Initialise_EnlargesTheFormByAPassedScaleOnlyOnce()
+        Using frm As New frmMoveApp()
+            Dim scaled As New Size(CInt(frm.Width * 1.5), CInt(frm.Height * 1.5))
+            frm.Initialise(New List(Of String)(), 1.5)
+            Assert.Equal(scaled, frm.Size)
+            frm.Initialise(New List(Of String)(), 1.5)
+            Assert.Equal(scaled, frm.Size)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SetLocationCentre_CentresTheFormOnTheScreen()
         Using frm As New frmMoveApp()
             Dim screen As New Rectangle(0, 0, 1920, 1080)
