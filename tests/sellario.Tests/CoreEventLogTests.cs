@@ -67,6 +67,10 @@ namespace sellario.Tests
                 Assert.False(_utils.CompareFileBytes(a, d, ref dup, ref err));
                 Assert.False(_utils.CompareFileBytes(a, a, ref dup, ref err));
                 Assert.False(_utils.CompareFileBytes(a, Path.Combine(dir.Root, "none"), ref dup, ref err));
+                using (new FileStream(b, FileMode.Open, FileAccess.Read))
+                {
+                    Assert.True(_utils.CompareFileBytes(a, b, ref dup, ref err));
+                }
             }
         }
 
@@ -97,6 +101,8 @@ namespace sellario.Tests
                 Assert.Equal(4, _utils.CoreFileMove(src, Path.Combine(dir.Root, "no", "b.txt")));
                 Assert.Equal(0, _utils.CoreFileMove(src, dest));
                 Assert.False(File.Exists(src));
+                Assert.Equal("moved", File.ReadAllText(dest));
+                Assert.Equal(6, _utils.CoreFileMove(dest, dest));
                 Assert.Equal("moved", File.ReadAllText(dest));
             }
         }
@@ -147,6 +153,8 @@ namespace sellario.Tests
                 File.WriteAllText(Path.Combine(src, "a.txt"), "changed");
                 Assert.False(_utils.CoreFolderCopy(src, dest));
                 Assert.Equal("a", File.ReadAllText(Path.Combine(dest, "a.txt")));
+                File.Delete(Path.Combine(dest, "a.txt"));
+                Assert.False(_utils.CoreFolderCopy(src, dest));
                 Assert.True(_utils.CoreFolderCopy(src, dest, true));
                 Assert.Equal("changed", File.ReadAllText(Path.Combine(dest, "a.txt")));
                 Assert.False(_utils.CoreFolderCopy(Path.Combine(dir.Root, "none"), dest));

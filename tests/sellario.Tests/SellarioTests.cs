@@ -51,6 +51,7 @@ namespace sellario.Tests
         [InlineData("\"/run-mode 1\"", true)]
         [InlineData("\"/run-mode abc\"", true)]
         [InlineData("\"/run-mode 2\"", false)]
+        [InlineData("/run-mode 2", false)]
         public void RunMode_TwoOpensTheWindowAndAnyOtherValueCleansUp(string args, bool cleans)
         {
             using (var dir = new TestFolders())

@@ -33,7 +33,7 @@ namespace sellario.Tests
         }
 
         [Fact]
-        public void ProcessRunning_KillsNothingUntilKillProcessAllowsIt()
+        public void SparedProcesses_AreNotKilledAndStillCountAsRunning()
         {
             using (var dir = new TestFolders())
             {
@@ -41,7 +41,8 @@ namespace sellario.Tests
                 Process sleeper = TestFolders.StartSleeper(dir.Root, name + ".exe");
                 try
                 {
-                    new WinProcess().ProcessRunning(name, true);
+                    Assert.True(new WinProcess().ProcessRunning(name, true));
+                    Assert.False(new WinProcess { DontKillProcID = sleeper.Id }.KillProcess(name));
                     Assert.False(sleeper.WaitForExit(500));
                 }
                 finally

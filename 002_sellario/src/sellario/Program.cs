@@ -54,7 +54,9 @@ namespace sellario
             {
                 return returnVal;
             }
+            int next = 0;
             foreach(String arg in args) {
+                next++;
                 if (string.IsNullOrEmpty(arg)) 
                 {
                     continue;
@@ -67,6 +69,11 @@ namespace sellario
                     // The match above ignores case but this replace does not, so "/RUN-MODE2"
                     // stays unparsed and yields 0.
                     workingStr = arg.Replace("/run-mode", "").Trim();
+                    // A switch given alone takes its value from the next argument.
+                    if (workingStr.Length == 0 && next < args.Length)
+                    {
+                        workingStr = args[next].Trim();
+                    }
                     workingStr = workingStr.Replace("\"","");
                     int outVal;
                     if (int.TryParse(workingStr, out outVal)) 

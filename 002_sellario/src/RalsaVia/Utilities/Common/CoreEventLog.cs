@@ -87,8 +87,8 @@ namespace RalsaVia.Utilities.Common
                     return false;
                 }
 
-                // When the compare runs, a byte-identical copy falls through to the read-only
-                // step, while a copy that differs returns true at once and skips that step.
+                // When the compare runs, a byte-identical copy returns true at once and skips the
+                // read-only step, while a copy that differs or cannot be compared fails.
                 if (booInCompare)
                 {
                     bool booDup = false;
@@ -103,7 +103,8 @@ namespace RalsaVia.Utilities.Common
                     {
                         if (!booDup)
                         {
-                            return true;
+                            outErr = "File copy does not match the source: " + strInFullPathDest;
+                            return false;
                         }
                     }
                 }
@@ -153,10 +154,10 @@ namespace RalsaVia.Utilities.Common
                 booOutDup = false;
                 lFileStr1 = null;
                 lFileStr2 = null;
-                // FileMode.Open with no FileShare argument gives read/write access and no sharing,
-                // so a file held open by another process makes this throw and return false.
-                lFileStr1 = new FileStream(strFile1, FileMode.Open);
-                lFileStr2 = new FileStream(strFile2, FileMode.Open);
+                // Read access shares reading only, so a read-only file compares, while a file that
+                // another process holds open for writing makes this throw and return false.
+                lFileStr1 = new FileStream(strFile1, FileMode.Open, FileAccess.Read);
+                lFileStr2 = new FileStream(strFile2, FileMode.Open, FileAccess.Read);
                 if (lFileStr1 == null || lFileStr2 == null)
                 {
                     errString = "lFileStr1 Is null Or lFileStr2 Is null";
@@ -225,9 +226,10 @@ namespace RalsaVia.Utilities.Common
 
 
         /// <summary>
-        /// Result codes: 0 moved, 1 source missing, 2 existing destination could not be deleted, 3
-        /// destination exists and no overwrite, 4 folder missing, 5 destination never appeared, 6
-        /// retries failed, 10 unexpected error. outErr is passed by value, so callers never see it.
+        /// Result codes: 0 moved, 1 source missing, 2 existing destination could not be moved aside,
+        /// 3 destination exists and no overwrite, 4 folder missing, 5 destination never appeared, 6
+        /// retries failed (an existing destination is put back), 10 unexpected error. outErr is
+        /// passed by value, so callers never see it.
         /// </summary>
         public int CoreFileMove(string strInFullPathSource, string strInFullPathDest, string outErr = "", int intInNoOfTries = 0, bool booInFirstCall = true, bool booInMakeSureNotReadOnly = false, bool checkDestFolder = true, bool overwriteDest = true)
         {
@@ -239,13 +241,16 @@ namespace RalsaVia.Utilities.Common
                     return 1;
                 }
 
+                string backup = null;
                 if (File.Exists(strInFullPathDest))
                 {
                     if (overwriteDest)
                     {
-                        if (!this.CoreFileDelete(strInFullPathDest, ref outErr, true))
+                        // The existing destination is kept aside until the move has succeeded.
+                        backup = strInFullPathDest + "." + Guid.NewGuid().ToString("N");
+                        if (this.CoreFileMove(strInFullPathDest, backup, outErr, 0, false) != 0)
                         {
-                            //error is set
+                            outErr = "Failed to move aside the existing destination: " + strInFullPathDest;
                             return 2;
                         }
                     }
@@ -284,6 +289,10 @@ namespace RalsaVia.Utilities.Common
                         isBusy = CoreFileMove(strInFullPathSource, strInFullPathDest, temp, intInNoOfTries, false, false) != 0;
                         if (isBusy)
                         {
+                            if (backup != null)
+                            {
+                                File.Move(backup, strInFullPathDest);
+                            }
                             return 6;
                         }
                     }
@@ -314,6 +323,10 @@ namespace RalsaVia.Utilities.Common
                 if (isBusy)
                 { //did not manage to move the file 
                     return 5;
+                }
+                if (backup != null)
+                {
+                    this.CoreFileDelete(backup, ref outErr, false);
                 }
                 return 0;
             }
@@ -395,7 +408,10 @@ namespace RalsaVia.Utilities.Common
             {
                 // Subfolders are copied first, and CreateSubdirectory also creates the destination
                 // root.
-                CoreFolderCopy(subDir.FullName, destDir.CreateSubdirectory(subDir.Name).FullName, overWriteFiles);
+                if (!CoreFolderCopy(subDir.FullName, destDir.CreateSubdirectory(subDir.Name).FullName, overWriteFiles))
+                {
+                    return false;
+                }
             }
 
             if (!this.CoreFolderCreate(folderDest))

@@ -53,6 +53,7 @@ namespace RalsaVia.Utilities.Common
             try
             {
                 NumberRunning = 0;
+                bool spared = false;
                 ReplaceEXEExtension(ref procName);
 
                 Process p = Process.GetCurrentProcess();
@@ -83,22 +84,23 @@ namespace RalsaVia.Utilities.Common
                             ProcessList[i].Kill();
                             System.Threading.Thread.Sleep(100);
                             // After each kill the whole list is fetched and checked again, so it
-                            // recurses once per ended process. A false result here stops the outer
-                            // loop too.
-                            if (!this.ProcessRunning(procName, kill))
-                                return false;
+                            // recurses once per ended process, and that check gives the result.
+                            return this.ProcessRunning(procName, kill);
                         }
 
                         if (!kill)
                             return true;
+                        // A spared process is still running; the rest of the list is still ended.
+                        spared = true;
                     }
                 }
 
-                return false;
+                return spared;
             }
             catch (Exception)
             {
-                return false;
+                // A kill that fails leaves the process running.
+                return kill;
             }
         }
 
