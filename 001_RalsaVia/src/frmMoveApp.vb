@@ -26,13 +26,13 @@ Public Class frmMoveApp
 
     Public Sub Initialise(ByVal apps As List(Of String), ByVal mainMonitorScaling As Double)
         If Me.InvokeRequired Then
-            ' Marshals onto the UI thread; the re-entered call takes its scale from
-            ' UICapGlobal.MainMonitorScale.
-            Me.Invoke(New MethodInvoker(Sub() Initialise(apps, UICapGlobal.MainMonitorScale)))
+            ' Marshals onto the UI thread with the caller's scale.
+            Me.Invoke(New MethodInvoker(Sub() Initialise(apps, mainMonitorScaling)))
             Return
         End If
         Me.apps = apps
         Me.monitorScaling = mainMonitorScaling
+        Me.totalSayOK = 0
         If Not Me.apps Is Nothing Then
             Me.lblHeading.Text = strHeading
             Me.mainScaling = mainMonitorScaling
@@ -119,6 +119,8 @@ Public Class frmMoveApp
     End Sub
 
     Private Sub frmMoveApp_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
+        ' Only the user's close is cancelled, so application exit and shutdown still close it.
+        If e.CloseReason <> CloseReason.UserClosing Then Return
         ManuallyClosed = True
         Me._1MinTimer.Start()
         ' Cancelling keeps the form and its state for reuse; it is only hidden.

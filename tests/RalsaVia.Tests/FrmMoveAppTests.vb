@@ -42,6 +42,10 @@ Public Class FrmMoveAppTests
                 Assert.Equal(name & ".exe" & Environment.NewLine, frm.lblApps.Text)
                 Assert.True(PumpUntil(Function() Not frm.Visible, 10000))
                 Assert.False(frm.IsVisible)
+
+                frm.ShowMe(True)
+                frm.Initialise(New List(Of String) From {name & ".exe"}, UICapGlobal.MainMonitorScale)
+                Assert.True(PumpUntil(Function() Not frm.Visible, 10000))
             End Using
         Finally
             app.Kill()
@@ -60,6 +64,11 @@ Public Class FrmMoveAppTests
             Assert.False(frm.Visible)
             Assert.False(frm.IsVisible)
             Assert.True(frm.ManuallyClosed)
+
+            Dim exitArgs As New ComponentModel.CancelEventArgs()
+            Application.Exit(exitArgs)
+            Assert.False(exitArgs.Cancel)
+            Assert.True(frm.IsDisposed)
         End Using
     End Sub
 

@@ -163,7 +163,7 @@ Partial Public Class Monitor
 
         Try
             Dim a_Length As Integer = SendMessageA(a_Handle, &H18A, a_Index, 0)
-            Dim a_Text As New StringBuilder(a_Length, a_Length)
+            Dim a_Text As New StringBuilder(a_Length + 1, a_Length + 1)
             SendMessageText(a_Handle, &H189, a_Index, a_Text)
             a_ListItem.Name = a_Text.ToString()
 
@@ -205,9 +205,10 @@ Partial Public Class Monitor
                                 TreeItem = a_TreeItem
                                 Exit Do
                             End If
-
-                            hItem = SendMessageA(Control, &H110A, 6, hItem)
                         End If
+
+                        ' The walk moves on even when the item could not be read.
+                        hItem = SendMessageA(Control, &H110A, 6, hItem)
                     Loop
                 End If
 
@@ -240,9 +241,9 @@ Partial Public Class Monitor
                             TreeItem = a_TreeItem
                             Exit Do
                         End If
-
-                        hItem = SendMessageA(Control, &H110A, 6, hItem)
                     End If
+
+                    hItem = SendMessageA(Control, &H110A, 6, hItem)
                 Loop
             End If
 
@@ -645,7 +646,7 @@ Partial Public Class Monitor
                 ' An Ex item whose real caption is empty also takes this path. CB_GETLBTEXT is
                 ' below WM_USER and is marshaled by Windows.
                 Dim a_Length As Integer = SendMessageA(a_Handle, &H149, a_Index, 0)
-                Dim a_Text As New StringBuilder(a_Length, a_Length)
+                Dim a_Text As New StringBuilder(a_Length + 1, a_Length + 1)
                 SendMessageText(a_Handle, &H148, a_Index, a_Text)
                 a_ComboItem.Name = a_Text.ToString()
             End If

@@ -76,10 +76,10 @@ Partial Public Class Monitor
                         If Not handler Is Nothing Then handler.Invoke(c, w2, p, v)
                     End If
                     ' Take the window under the top-left corner of the match. If that point hits
-                    ' this process or no window at all, the window reported with the object is
-                    ' used instead.
+                    ' this process, no window at all or a window of another process than wnd's,
+                    ' the window reported with the object is used instead.
                     _foundWindowHandle = CType(WindowFromPointPhysical(c.Bounds.X, c.Bounds.Y), Integer)
-                    If GetWindowProcessId(_foundWindowHandle) = Process.GetCurrentProcess.Id OrElse _foundWindowHandle = 0 OrElse GetWindowProcessId(CInt(_useAlternateHandle)) <> GetWindowProcessId(CType(wnd, Integer)) Then
+                    If GetWindowProcessId(_foundWindowHandle) = Process.GetCurrentProcess.Id OrElse _foundWindowHandle = 0 OrElse GetWindowProcessId(_foundWindowHandle) <> GetWindowProcessId(CType(wnd, Integer)) Then
                         _foundWindowHandle = CType(wnd, Integer)
                     End If
                     Return FirstRect
@@ -169,7 +169,7 @@ Partial Public Class Monitor
                             ' name, the link-level rectangle is accepted as the match.
                             If w.AccessibleRole = AccessibleRole.Text AndAlso w.Parent.AccessibleRole = AccessibleRole.Link AndAlso w.Parent.ControlName <> Nothing AndAlso w.ControlName <> Nothing AndAlso w.Parent.ControlName.Trim.Contains(w.ControlName.Trim) Then
                                 _foundWindowHandle = CType(WindowFromPointPhysical(c.Bounds.X, c.Bounds.Y), Integer)
-                                If GetWindowProcessId(_foundWindowHandle) = Process.GetCurrentProcess.Id OrElse _foundWindowHandle = 0 OrElse GetWindowProcessId(CInt(_useAlternateHandle)) <> GetWindowProcessId(CType(wnd, Integer)) Then
+                                If GetWindowProcessId(_foundWindowHandle) = Process.GetCurrentProcess.Id OrElse _foundWindowHandle = 0 OrElse GetWindowProcessId(_foundWindowHandle) <> GetWindowProcessId(CType(wnd, Integer)) Then
                                     _foundWindowHandle = CType(wnd, Integer)
                                 End If
                                 Return FirstRect

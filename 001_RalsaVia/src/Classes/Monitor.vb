@@ -163,7 +163,7 @@ Partial Public Class Monitor
         Dim capturedResult As Boolean = captured
         Dim extraResult As Boolean = extra
         RaiseEvent AlternativeCapture(appName, windowName, controlName, handled, capturedResult, extraResult)
-        captured = captured OrElse If(capturedResult = False, False, captured)
+        captured = captured OrElse capturedResult
         ' extra always takes the handler's value.
         extra = extraResult
         ' For baslink.exe a handled event still counts as not handled. A Nothing appName counts as
@@ -281,6 +281,7 @@ Partial Public Class Monitor
                                     End If
                                     info.ControlWindowIndex = GetWindowIndex(hwnd)
                                     info.Bounds = GetWindowRectangle(hwnd, False)
+                                    info.ControlWindowName = GetWindowClassName(hwnd)
                                     If info.ControlWindowName.Contains("Button") Then
                                         info.Role = 43
                                     ElseIf info.ControlWindowName.Contains("Edit") Then

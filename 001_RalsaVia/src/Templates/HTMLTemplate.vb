@@ -11,7 +11,9 @@ Public Class HTMLTemplate
         g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
         ' The overlay covers x 24 to 48, so it is clipped if the scaled width is under 48.
         g.DrawImage(My.Resources.help_icon1, New Rectangle(24, 34, 24, 24))
-        g.DrawEllipse(New Pen(Color.FromArgb(100, 0, 0, 0)), New Rectangle(25, 35, 21, 21))
+        Dim ellipsePen As New Pen(Color.FromArgb(100, 0, 0, 0))
+        g.DrawEllipse(ellipsePen, New Rectangle(25, 35, 21, 21))
+        ellipsePen.Dispose()
         g.Dispose()
         Dim htmlBuilder As New System.Text.StringBuilder
         htmlBuilder.AppendLine("<html>")
@@ -31,7 +33,7 @@ Public Class HTMLTemplate
         htmlBuilder.AppendLine("             body.b{margin:0;padding:0;overflow:hidden}")
         htmlBuilder.AppendLine("        </style>")
         htmlBuilder.AppendLine("    </body>")
-        htmlBuilder.AppendLine("<html>")
+        htmlBuilder.AppendLine("</html>")
         Me.Html = htmlBuilder.ToString
         Me.Name = "Web"
     End Sub
