@@ -330,7 +330,7 @@ skip1:
                         Return 0
                     End If
                 ElseIf w2.AccessibleRole = AccessibleRole.List Then
-                    Dim m_ As ListInfo = FindListItemByText2(w1.hwnd, w2.ControlName)
+                    Dim m_ As ListInfo = FindListBoxItemByText(w1.hwnd, w2.ControlName)
                     GetWindowRectangle(w1.hwnd, False)
                     If m_.Name = w2.ControlName AndAlso m_.Bounds2 <> Nothing Then
                         w1.Bounds = m_.Bounds2

@@ -62,7 +62,7 @@ Partial Public Class Monitor
     ''' index and the item height rather than read from the control, so every row is assumed to have
     ''' the same height.
     ''' </summary>
-    Private Function FindListItemAt2(ByVal Control As Integer, ByVal CaptureLocation As Point) As ListInfo
+    Private Function FindListBoxItemAt(ByVal Control As Integer, ByVal CaptureLocation As Point) As ListInfo
         Dim ListItem As New ListInfo()
 
         Try
@@ -118,7 +118,7 @@ Partial Public Class Monitor
     ''' the top index are never matched, and an empty ListInfo is returned on no match or on any
     ''' error.
     ''' </summary>
-    Private Function FindListItemByText2(ByVal Control As Integer, ByVal Index As String) As ListInfo
+    Private Function FindListBoxItemByText(ByVal Control As Integer, ByVal Index As String) As ListInfo
         Dim ListItem As New ListInfo()
 
         Try

@@ -267,7 +267,7 @@ Partial Public Class Monitor
                             Else
                                 Dim comboItem As New ComboBoxInfo()
                                 If Not ShouldSkipType(GetType(ComboBoxInfo), windowClass) Then
-                                    comboItem = FindComboBoxItemAt(hwnd, pt)
+                                    comboItem = FindComboItemAt(hwnd, pt)
                                 End If
                                 If comboItem.Bounds2 <> Rectangle.Empty Then
                                     info.ControlName = comboItem.Name
