@@ -39,9 +39,9 @@ Partial Public Class Monitor
             If Not c Is Nothing Then
                 FirstRect = c.Bounds
             End If
-            If w Is w2.Child AndAlso w.Role = 12 Then
-                ' Special handling applies only when w is the direct child of w2 and has role 12
-                ' (menu item). For pdfplus.exe the recorded size is kept and shifted by the
+            If w Is w2.Child AndAlso w.Role = AccessibleRole.MenuItem Then
+                ' Special handling applies only when w is the direct child of w2 and is a menu
+                ' item. For pdfplus.exe the recorded size is kept and shifted by the
                 ' recorded offset from the parent. Example: w at (120,40) and parent at (100,30)
                 ' move FirstRect by (20,10).
                 If v <> 1 AndAlso (w2.Parent Is Nothing OrElse c.Bounds.Size <> w2.Parent.Bounds.Size) Then
@@ -57,8 +57,8 @@ Partial Public Class Monitor
                 End If
             End If
             If Not Log Is Nothing AndAlso Log.On Then Log.Add(sp & "  **** GetRectFromObject: v=" & v.ToString & vbCrLf, 1)
-            Dim ff1 As Boolean = (TypeOf c.Role Is String AndAlso c.Role.ToString.ToLower.StartsWith("browser") AndAlso w2.Role = 9)
-            Dim ccfr As Boolean = (w.ProccessName <> Nothing AndAlso w.ProccessName.ToLower = "chrome.exe" AndAlso c.Name <> Nothing AndAlso c.Name.ToString.ToLower.StartsWith("web contents") AndAlso w2.Role = 9)
+            Dim ff1 As Boolean = (TypeOf c.Role Is String AndAlso c.Role.ToString.ToLower.StartsWith("browser") AndAlso w2.Role = AccessibleRole.Window)
+            Dim ccfr As Boolean = (w.ProccessName <> Nothing AndAlso w.ProccessName.ToLower = "chrome.exe" AndAlso c.Name <> Nothing AndAlso c.Name.ToString.ToLower.StartsWith("web contents") AndAlso w2.Role = AccessibleRole.Window)
             ' For Chrome, when the parent object is named "web contents" and w2 has at least two
             ' ancestors, the search moves up one recorded level and forces a descent.
             Dim uec As Boolean = (w.ProccessName <> Nothing AndAlso w.ProccessName.ToLower = "chrome.exe" AndAlso Not p Is Nothing AndAlso p.accName(0) <> Nothing AndAlso p.accName(0).ToLower.ToLower.StartsWith("web contents") AndAlso Not w2.Parent Is Nothing AndAlso Not w2.Parent.Parent Is Nothing)
@@ -100,9 +100,9 @@ Partial Public Class Monitor
                         If w2 Is w Then
                             w3 = Nothing
                         End If
-                        If w.ProccessName.ToLower = "firefox.exe" AndAlso w2.Role = 9 AndAlso TypeOf c.Role Is Integer AndAlso (c.Role = AccessibleRole.Pane OrElse c.Role = AccessibleRole.PropertyPage) OrElse w3 Is Nothing Then
+                        If w.ProccessName.ToLower = "firefox.exe" AndAlso w2.Role = AccessibleRole.Window AndAlso TypeOf c.Role Is Integer AndAlso (c.Role = AccessibleRole.Pane OrElse c.Role = AccessibleRole.PropertyPage) OrElse w3 Is Nothing Then
                             w3 = w2
-                        ElseIf w2.Role = 9 Then
+                        ElseIf w2.Role = AccessibleRole.Window Then
                             Dim a1 As Object = GetAllInfoFromObject(oo, w, w2)
                             ' If the child picked for a window-level step has a role incompatible
                             ' with the next level, retry the same level with that child, except in
@@ -115,10 +115,10 @@ Partial Public Class Monitor
                                     Return FirstRect
                                 End Try
                             End If
-                        ElseIf w2.Role = 12 AndAlso p Is Nothing AndAlso Not w3.Child Is Nothing AndAlso w3.Child.Role = 10 Then
+                        ElseIf w2.Role = AccessibleRole.MenuItem AndAlso p Is Nothing AndAlso Not w3.Child Is Nothing AndAlso w3.Child.Role = AccessibleRole.Client Then
                             w3 = w3.Child
                         End If
-                        If Not p Is Nothing AndAlso w2.Role = 42 AndAlso TypeOf c.Role Is Integer AndAlso c.Role = AccessibleRole.Link OrElse (w3 Is Nothing OrElse v = -1 AndAlso (w2.Role = 33 OrElse w2.Role = 43)) Then
+                        If Not p Is Nothing AndAlso w2.Role = AccessibleRole.Text AndAlso TypeOf c.Role Is Integer AndAlso c.Role = AccessibleRole.Link OrElse (w3 Is Nothing OrElse v = -1 AndAlso (w2.Role = AccessibleRole.List OrElse w2.Role = AccessibleRole.PushButton)) Then
                             w3 = w2
                         End If
                         Dim tww As WindowInformation = w2
@@ -175,9 +175,9 @@ Partial Public Class Monitor
                                 Return FirstRect
                             End If
                         End If
-                        ' And binds tighter than Or, so a list (33) always takes this branch, and
-                        ' v = 1 takes it unless w2 is a dialog (18).
-                        If v = 1 AndAlso w2.Role <> 18 OrElse w2.Role = 33 Then
+                        ' And binds tighter than Or, so a list always takes this branch, and v = 1
+                        ' takes it unless w2 is a dialog.
+                        If v = 1 AndAlso w2.Role <> AccessibleRole.Dialog OrElse w2.Role = AccessibleRole.List Then
                             If Not Log Is Nothing AndAlso Log.On Then Log.Add(sp & "  **** GetRectFromObject: v = 1 and w2 != 18 or w2 != 33", 1)
                             Dim pc As Accessibility.IAccessible = Nothing
                             Dim vc As Object = Nothing
@@ -195,7 +195,7 @@ Partial Public Class Monitor
                             If ret4 <> Nothing Then
                                 Return ret4
                             End If
-                        ElseIf p Is Nothing OrElse w2.Role = 18 Then
+                        ElseIf p Is Nothing OrElse w2.Role = AccessibleRole.Dialog Then
                             If Not Log Is Nothing AndAlso Log.On Then Log.Add(sp & "  **** GetRectFromObject: p Is Nothing or w2 = 18", 1)
                             w3 = w3.Child
                             If w3 Is Nothing Then GoTo skip1
@@ -203,7 +203,7 @@ Partial Public Class Monitor
                             If ret3 <> Nothing Then
                                 Return ret3
                             End If
-                        ElseIf w2.Role = 38 Then
+                        ElseIf w2.Role = AccessibleRole.PropertyPage Then
                             If Not Log Is Nothing AndAlso Log.On Then Log.Add(sp & "  **** GetRectFromObject: w2 = 38", 1)
                             Dim a1 As Object = GetAllInfoFromObject(oo, w, w2)
                             If a1 Is Nothing Then GoTo skip1
@@ -266,11 +266,11 @@ skip1:
     End Function
 
     ''' <summary>
-    ''' Roles 18 (dialog) and 43 (push button) accept any child role. 46 (combo box) accepts 18, and
-    ''' 9 (window) accepts 9.
+    ''' A dialog or push button accepts any child role, a combo box accepts a dialog, and a window
+    ''' accepts a window.
     ''' </summary>
     Private Function IsRoleCompatible(ByVal r1 As Integer, ByVal r2 As Integer) As Boolean
-        If r1 = 18 OrElse r1 = 43 OrElse (r1 = 46 AndAlso r2 = 18) OrElse (r1 = 9 AndAlso r2 = 9) Then Return True
+        If r1 = AccessibleRole.Dialog OrElse r1 = AccessibleRole.PushButton OrElse (r1 = AccessibleRole.ComboBox AndAlso r2 = AccessibleRole.Dialog) OrElse (r1 = AccessibleRole.Window AndAlso r2 = AccessibleRole.Window) Then Return True
         Return False
     End Function
 
@@ -288,13 +288,13 @@ skip1:
                 score = 0
                 ' The final flags are set for top-level windows (no parent), and for matching
                 ' ComboBox window classes.
-                If w2.Equals(w1, score, False, -1, w1.ControlWindowName = w2.ControlWindowName AndAlso w2.ControlWindowName = "ComboBox" OrElse GetParent(CType(w1.hwnd, IntPtr)) = CType(0, IntPtr), GetParent(CType(w1.hwnd, IntPtr)) = CType(0, IntPtr)) Then
+                If w2.Equals(w1, score, False, -1, w1.ControlWindowName = w2.ControlWindowName AndAlso w2.ControlWindowName = "ComboBox" OrElse GetParent(CType(w1.hwnd, IntPtr)) = IntPtr.Zero, GetParent(CType(w1.hwnd, IntPtr)) = IntPtr.Zero) Then
                     Return 0
                 End If
             End If
             If Not w3 Is Nothing Then
                 score = 0
-                If w3.Equals(w1, score, False, -1, GetParent(CType(w1.hwnd, IntPtr)) = CType(0, IntPtr), GetParent(CType(w1.hwnd, IntPtr)) = CType(0, IntPtr)) Then
+                If w3.Equals(w1, score, False, -1, GetParent(CType(w1.hwnd, IntPtr)) = IntPtr.Zero, GetParent(CType(w1.hwnd, IntPtr)) = IntPtr.Zero) Then
                     Return 1
                 End If
             End If

@@ -36,9 +36,9 @@ Partial Public Class Monitor
                         Catch ex As Exception
 
                         End Try
-                        ' Combo boxes (role 46) also lose their text, which leaves the ID as the
-                        ' only identifier.
-                        If info.Role = 46 Then
+                        ' Combo boxes also lose their text, which leaves the ID as the only
+                        ' identifier.
+                        If info.Role = AccessibleRole.ComboBox Then
                             info.ControlText = ""
                         End If
                         info.ControlName = ""
@@ -206,9 +206,7 @@ Partial Public Class Monitor
             If menuItem.Text2 IsNot Nothing Then
                 info.ControlName = menuItem.Text2
             End If
-            ' Menu hits keep the role set by GetMenuItemAtPoint. The fixed roles below are
-            ' AccessibleRole values: 22 ToolBar, 34 ListItem, 33 List, 36 OutlineItem, 37 PageTab,
-            ' 46 ComboBox.
+            ' Menu hits keep the role set by GetMenuItemAtPoint.
             info.Role = CInt(role)
             info.Bounds = menuItem.Bounds2
             info.ControlIndex = menuItem.Index
@@ -219,7 +217,7 @@ Partial Public Class Monitor
             End If
             If toolbarItem.Bounds2 <> Rectangle.Empty Then
                 info.ControlName = toolbarItem.Name
-                info.Role = 22
+                info.Role = AccessibleRole.ToolBar
                 info.Bounds = toolbarItem.Bounds2
                 info.ControlIndex = toolbarItem.Index
             Else
@@ -229,7 +227,7 @@ Partial Public Class Monitor
                 End If
                 If listItem.Bounds2 <> Rectangle.Empty Then
                     info.ControlName = listItem.Name
-                    info.Role = 34
+                    info.Role = AccessibleRole.ListItem
                     info.Bounds = listItem.Bounds2
                     info.ControlIndex = listItem.Index
                 Else
@@ -241,7 +239,7 @@ Partial Public Class Monitor
                     End If
                     If listItem.Bounds2 <> Rectangle.Empty Then
                         info.ControlName = listItem.Name
-                        info.Role = 33
+                        info.Role = AccessibleRole.List
                         info.Bounds = listItem.Bounds2
                         info.ControlIndex = listItem.Index
                     Else
@@ -251,7 +249,7 @@ Partial Public Class Monitor
                         End If
                         If treeItem.Bounds2 <> Rectangle.Empty Then
                             info.ControlName = treeItem.Name
-                            info.Role = 36
+                            info.Role = AccessibleRole.OutlineItem
                             info.Bounds = treeItem.Bounds2
                             info.ControlIndex = treeItem.Index
                         Else
@@ -261,7 +259,7 @@ Partial Public Class Monitor
                             End If
                             If tabItem.Bounds2 <> Rectangle.Empty Then
                                 info.ControlName = tabItem.Name
-                                info.Role = 37
+                                info.Role = AccessibleRole.PageTab
                                 info.Bounds = tabItem.Bounds2
                                 info.ControlIndex = tabItem.Index
                             Else
@@ -271,7 +269,7 @@ Partial Public Class Monitor
                                 End If
                                 If comboItem.Bounds2 <> Rectangle.Empty Then
                                     info.ControlName = comboItem.Name
-                                    info.Role = 46
+                                    info.Role = AccessibleRole.ComboBox
                                     info.Bounds = comboItem.Bounds2
                                     info.ControlIndex = comboItem.Index
                                 Else
@@ -283,9 +281,9 @@ Partial Public Class Monitor
                                     info.Bounds = GetWindowRectangle(hwnd, False)
                                     info.ControlWindowName = GetWindowClassName(hwnd)
                                     If info.ControlWindowName.Contains("Button") Then
-                                        info.Role = 43
+                                        info.Role = AccessibleRole.PushButton
                                     ElseIf info.ControlWindowName.Contains("Edit") Then
-                                        info.Role = 42
+                                        info.Role = AccessibleRole.Text
                                     ElseIf GetLabelText(hwnd) <> "" Then
                                         info.ControlName = GetLabelText(hwnd)
                                     Else
