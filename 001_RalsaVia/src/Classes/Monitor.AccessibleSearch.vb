@@ -57,12 +57,12 @@ Partial Public Class Monitor
                 End If
             End If
             If Not Log Is Nothing AndAlso Log.On Then Log.Add(sp & "  **** GetRectFromObject: v=" & v.ToString & vbCrLf, 1)
-            Dim ff1 As Boolean = (TypeOf c.Role Is String AndAlso c.Role.ToString.ToLower.StartsWith("browser") AndAlso w2.Role = AccessibleRole.Window)
-            Dim ccfr As Boolean = (w.ProccessName <> Nothing AndAlso w.ProccessName.ToLower = "chrome.exe" AndAlso c.Name <> Nothing AndAlso c.Name.ToString.ToLower.StartsWith("web contents") AndAlso w2.Role = AccessibleRole.Window)
+            Dim isBrowserRole As Boolean = (TypeOf c.Role Is String AndAlso c.Role.ToString.ToLower.StartsWith("browser") AndAlso w2.Role = AccessibleRole.Window)
+            Dim isChromeWebContents As Boolean = (w.ProccessName <> Nothing AndAlso w.ProccessName.ToLower = "chrome.exe" AndAlso c.Name <> Nothing AndAlso c.Name.ToString.ToLower.StartsWith("web contents") AndAlso w2.Role = AccessibleRole.Window)
             ' For Chrome, when the parent object is named "web contents" and w2 has at least two
             ' ancestors, the search moves up one recorded level and forces a descent.
-            Dim uec As Boolean = (w.ProccessName <> Nothing AndAlso w.ProccessName.ToLower = "chrome.exe" AndAlso Not p Is Nothing AndAlso p.accName(0) <> Nothing AndAlso p.accName(0).ToLower.ToLower.StartsWith("web contents") AndAlso Not w2.Parent Is Nothing AndAlso Not w2.Parent.Parent Is Nothing)
-            If uec Then
+            Dim isInChromeWebContents As Boolean = (w.ProccessName <> Nothing AndAlso w.ProccessName.ToLower = "chrome.exe" AndAlso Not p Is Nothing AndAlso p.accName(0) <> Nothing AndAlso p.accName(0).ToLower.StartsWith("web contents") AndAlso Not w2.Parent Is Nothing AndAlso Not w2.Parent.Parent Is Nothing)
+            If isInChromeWebContents Then
                 w2 = w2.Parent
                 v = 1
             End If
@@ -83,7 +83,7 @@ Partial Public Class Monitor
                         _foundWindowHandle = CType(wnd, Integer)
                     End If
                     Return FirstRect
-                ElseIf v = 1 OrElse p Is Nothing OrElse ff1 OrElse ccfr OrElse uec OrElse TypeOf c.Role Is Integer AndAlso r1_under_r2(CInt(c.Role), w2.Role, w, w2) OrElse (_crawlDepthLimit > 0 AndAlso StackIndex < _crawlDepthLimit) Then
+                ElseIf v = 1 OrElse p Is Nothing OrElse isBrowserRole OrElse isChromeWebContents OrElse isInChromeWebContents OrElse TypeOf c.Role Is Integer AndAlso r1_under_r2(CInt(c.Role), w2.Role, w, w2) OrElse (_crawlDepthLimit > 0 AndAlso StackIndex < _crawlDepthLimit) Then
                     If Not Log Is Nothing AndAlso Log.On Then Log.Add(sp & "  **** GetRectFromObject: v=1 or p or ff1 or ccfr", 1)
                     ' Only IAccessible objects can be descended; anything else ends this level
                     ' empty.
@@ -121,25 +121,25 @@ Partial Public Class Monitor
                         If Not p Is Nothing AndAlso w2.Role = AccessibleRole.Text AndAlso TypeOf c.Role Is Integer AndAlso c.Role = AccessibleRole.Link OrElse (w3 Is Nothing OrElse v = -1 AndAlso (w2.Role = AccessibleRole.List OrElse w2.Role = AccessibleRole.PushButton)) Then
                             w3 = w2
                         End If
-                        Dim tww As WindowInformation = w2
-                        Dim i_ As Integer = 1
-                        ' Measure how far w2 is from the end of the recorded chain: i_ starts at 1
-                        ' and gains one per Child step, so w2 -> A -> B ends at 4. The walk stops
-                        ' once i_ reaches _bestDepth, so only a strictly shorter chain replaces
-                        ' the stored best candidate.
-                        While Not tww Is Nothing AndAlso i_ < _bestDepth
+                        Dim chainNode As WindowInformation = w2
+                        Dim chainLength As Integer = 1
+                        ' Measure how far w2 is from the end of the recorded chain: chainLength
+                        ' starts at 1 and gains one per Child step, so w2 -> A -> B ends at 4. The
+                        ' walk stops once chainLength reaches _bestDepth, so only a strictly
+                        ' shorter chain replaces the stored best candidate.
+                        While Not chainNode Is Nothing AndAlso chainLength < _bestDepth
                             ' A node that is its own Child would loop forever, so the walk ends
                             ' there.
-                            If tww Is tww.Child Then
-                                tww = Nothing
+                            If chainNode Is chainNode.Child Then
+                                chainNode = Nothing
                             Else
-                                tww = tww.Child
-                                i_ = i_ + 1
+                                chainNode = chainNode.Child
+                                chainLength = chainLength + 1
                             End If
                         End While
-                        If i_ < _bestDepth Then
+                        If chainLength < _bestDepth Then
                             _bestWindow = w2
-                            _bestDepth = i_
+                            _bestDepth = chainLength
                             _bestBounds = New Object() {c.Bounds, wnd}
                         End If
                         If Not Log Is Nothing AndAlso Log.On Then
@@ -302,59 +302,59 @@ skip1:
                 If w2.AccessibleRole = AccessibleRole.ToolBar Then
                     ' Toolbar buttons are looked up by recorded index, and the name must also
                     ' match. Menu items below are taken by index alone.
-                    Dim i_ As ToolBarInfo = GetToolbarButton(w1.hwnd, w2.ControlIndex)
-                    If i_.Name = w2.ControlName AndAlso i_.Bounds2 <> Nothing Then
-                        w1.Bounds = i_.Bounds2
+                    Dim button As ToolBarInfo = GetToolbarButton(w1.hwnd, w2.ControlIndex)
+                    If button.Name = w2.ControlName AndAlso button.Bounds2 <> Nothing Then
+                        w1.Bounds = button.Bounds2
                         Return 0
                     End If
                 ElseIf w2.AccessibleRole = AccessibleRole.MenuItem Then
-                    Dim m_ As MenuItemInfo2 = GetMenuItemByIndex(w1.hwnd, w2.ControlIndex)
-                    If m_.Bounds2 <> Nothing Then
-                        w1.Bounds = m_.Bounds2
+                    Dim item As MenuItemInfo2 = GetMenuItemByIndex(w1.hwnd, w2.ControlIndex)
+                    If item.Bounds2 <> Nothing Then
+                        w1.Bounds = item.Bounds2
                         Return 0
                     End If
                 ElseIf w2.AccessibleRole = AccessibleRole.MenuPopup Then
-                    Dim m_ As MenuItemInfo2 = GetMenuItemByIndex(w1.hwnd, w2.ControlIndex)
+                    Dim item As MenuItemInfo2 = GetMenuItemByIndex(w1.hwnd, w2.ControlIndex)
                     GetWindowRectangle(w1.hwnd, False)
-                    If m_.Text2 = w2.ControlName AndAlso m_.Bounds2 <> Nothing Then
-                        w1.Bounds = m_.Bounds2
+                    If item.Text2 = w2.ControlName AndAlso item.Bounds2 <> Nothing Then
+                        w1.Bounds = item.Bounds2
                         Return 0
                     End If
                 ElseIf w2.AccessibleRole = AccessibleRole.ListItem Then
                     ' List, tree, tab and combo items are looked up by recorded text. The returned
                     ' name must equal it, and the bounds must be non-empty.
-                    Dim m_ As ListInfo = FindListItemByText(w1.hwnd, w2.ControlName)
+                    Dim item As ListInfo = FindListItemByText(w1.hwnd, w2.ControlName)
                     GetWindowRectangle(w1.hwnd, False)
-                    If m_.Name = w2.ControlName AndAlso m_.Bounds2 <> Nothing Then
-                        w1.Bounds = m_.Bounds2
+                    If item.Name = w2.ControlName AndAlso item.Bounds2 <> Nothing Then
+                        w1.Bounds = item.Bounds2
                         Return 0
                     End If
                 ElseIf w2.AccessibleRole = AccessibleRole.List Then
-                    Dim m_ As ListInfo = FindListBoxItemByText(w1.hwnd, w2.ControlName)
+                    Dim item As ListInfo = FindListBoxItemByText(w1.hwnd, w2.ControlName)
                     GetWindowRectangle(w1.hwnd, False)
-                    If m_.Name = w2.ControlName AndAlso m_.Bounds2 <> Nothing Then
-                        w1.Bounds = m_.Bounds2
+                    If item.Name = w2.ControlName AndAlso item.Bounds2 <> Nothing Then
+                        w1.Bounds = item.Bounds2
                         Return 0
                     End If
                 ElseIf w2.AccessibleRole = AccessibleRole.OutlineItem Then
-                    Dim m_ As OutlineItemInfo = FindTreeItemByText(w1.hwnd, w2.ControlName)
+                    Dim item As OutlineItemInfo = FindTreeItemByText(w1.hwnd, w2.ControlName)
                     GetWindowRectangle(w1.hwnd, False)
-                    If m_.Name = w2.ControlName AndAlso m_.Bounds2 <> Nothing Then
-                        w1.Bounds = m_.Bounds2
+                    If item.Name = w2.ControlName AndAlso item.Bounds2 <> Nothing Then
+                        w1.Bounds = item.Bounds2
                         Return 0
                     End If
                 ElseIf w2.AccessibleRole = AccessibleRole.PageTab Then
-                    Dim m_ As PageTabInfo = FindTabItemByText(w1.hwnd, w2.ControlName)
+                    Dim item As PageTabInfo = FindTabItemByText(w1.hwnd, w2.ControlName)
                     GetWindowRectangle(w1.hwnd, False)
-                    If m_.Name = w2.ControlName AndAlso m_.Bounds2 <> Nothing Then
-                        w1.Bounds = m_.Bounds2
+                    If item.Name = w2.ControlName AndAlso item.Bounds2 <> Nothing Then
+                        w1.Bounds = item.Bounds2
                         Return 0
                     End If
                 ElseIf w2.AccessibleRole = AccessibleRole.ComboBox Then
-                    Dim m_ As ComboBoxInfo = FindComboItemByText(w1.hwnd, w2.ControlName)
+                    Dim item As ComboBoxInfo = FindComboItemByText(w1.hwnd, w2.ControlName)
                     GetWindowRectangle(w1.hwnd, False)
-                    If m_.Name = w2.ControlName AndAlso m_.Bounds2 <> Nothing Then
-                        w1.Bounds = m_.Bounds2
+                    If item.Name = w2.ControlName AndAlso item.Bounds2 <> Nothing Then
+                        w1.Bounds = item.Bounds2
                         Return 0
                     End If
                 End If
