@@ -25,8 +25,8 @@ Partial Class frmMoveApp
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmMoveApp))
         Me.lblHeading = New System.Windows.Forms.Label()
         Me.lblApps = New System.Windows.Forms.Label()
-        Me.ProgressBar1 = New System.Windows.Forms.ProgressBar()
-        Me.Label1 = New System.Windows.Forms.Label()
+        Me.prgWaiting = New System.Windows.Forms.ProgressBar()
+        Me.lblThankYou = New System.Windows.Forms.Label()
         Me.SuspendLayout()
         '
         'lblHeading
@@ -49,24 +49,24 @@ Partial Class frmMoveApp
         Me.lblApps.TabIndex = 1
         Me.lblApps.Text = "apps"
         '
-        'ProgressBar1
+        'prgWaiting
         '
-        Me.ProgressBar1.Location = New System.Drawing.Point(16, 204)
-        Me.ProgressBar1.Name = "ProgressBar1"
-        Me.ProgressBar1.Size = New System.Drawing.Size(383, 23)
-        Me.ProgressBar1.Style = System.Windows.Forms.ProgressBarStyle.Marquee
-        Me.ProgressBar1.TabIndex = 2
+        Me.prgWaiting.Location = New System.Drawing.Point(16, 204)
+        Me.prgWaiting.Name = "prgWaiting"
+        Me.prgWaiting.Size = New System.Drawing.Size(383, 23)
+        Me.prgWaiting.Style = System.Windows.Forms.ProgressBarStyle.Marquee
+        Me.prgWaiting.TabIndex = 2
         '
-        'Label1
+        'lblThankYou
         '
-        Me.Label1.AutoSize = True
-        Me.Label1.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!)
-        Me.Label1.Location = New System.Drawing.Point(12, 168)
-        Me.Label1.Margin = New System.Windows.Forms.Padding(2, 0, 2, 0)
-        Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(86, 20)
-        Me.Label1.TabIndex = 3
-        Me.Label1.Text = "Thank you."
+        Me.lblThankYou.AutoSize = True
+        Me.lblThankYou.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!)
+        Me.lblThankYou.Location = New System.Drawing.Point(12, 168)
+        Me.lblThankYou.Margin = New System.Windows.Forms.Padding(2, 0, 2, 0)
+        Me.lblThankYou.Name = "lblThankYou"
+        Me.lblThankYou.Size = New System.Drawing.Size(86, 20)
+        Me.lblThankYou.TabIndex = 3
+        Me.lblThankYou.Text = "Thank you."
         '
         'frmMoveApp
         '
@@ -74,8 +74,8 @@ Partial Class frmMoveApp
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.BackColor = System.Drawing.Color.White
         Me.ClientSize = New System.Drawing.Size(410, 239)
-        Me.Controls.Add(Me.Label1)
-        Me.Controls.Add(Me.ProgressBar1)
+        Me.Controls.Add(Me.lblThankYou)
+        Me.Controls.Add(Me.prgWaiting)
         Me.Controls.Add(Me.lblApps)
         Me.Controls.Add(Me.lblHeading)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
@@ -94,6 +94,6 @@ Partial Class frmMoveApp
     End Sub
     Friend WithEvents lblHeading As Label
     Friend WithEvents lblApps As Label
-    Friend WithEvents ProgressBar1 As ProgressBar
-    Friend WithEvents Label1 As Label
+    Friend WithEvents prgWaiting As ProgressBar
+    Friend WithEvents lblThankYou As Label
 End Class

@@ -58,7 +58,7 @@ Public Class frmMoveApp
         Return New Point(toolbarLeft, toolbarTop)
     End Function
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmMoveApp_Load(sender As Object, e As EventArgs) Handles MyBase.Load
     End Sub
 
     Private Sub SayOK()
@@ -112,8 +112,8 @@ Public Class frmMoveApp
                 Me.lblHeading.Location = New Point(Me.lblHeading.Location.X * Me.mainScaling, Me.lblHeading.Location.Y * Me.mainScaling)
                 Me.lblApps.Size = New Size(Me.lblApps.Width * Me.mainScaling, Me.lblApps.Height * Me.mainScaling)
                 Me.lblApps.Location = New Point(Me.lblApps.Location.X * Me.mainScaling, Me.lblApps.Location.Y * Me.mainScaling)
-                Me.ProgressBar1.Size = New Size(Me.ProgressBar1.Width * Me.mainScaling, Me.ProgressBar1.Height * Me.mainScaling)
-                Me.ProgressBar1.Location = New Point(Me.ProgressBar1.Location.X * Me.mainScaling, Me.ProgressBar1.Location.Y * Me.mainScaling)
+                Me.prgWaiting.Size = New Size(Me.prgWaiting.Width * Me.mainScaling, Me.prgWaiting.Height * Me.mainScaling)
+                Me.prgWaiting.Location = New Point(Me.prgWaiting.Location.X * Me.mainScaling, Me.prgWaiting.Location.Y * Me.mainScaling)
             End If
         End If
     End Sub
