@@ -283,10 +283,9 @@ namespace RalsaVia.Utilities.Common
                         isBusy = true;
                         ++intInNoOfTries;
                         Thread.Sleep(100);
-                        string temp = "";
                         // Each failed move retries recursively with the try count raised; a nested
                         // failure returns 6 straight away.
-                        isBusy = CoreFileMove(strInFullPathSource, strInFullPathDest, temp, intInNoOfTries, false, false) != 0;
+                        isBusy = CoreFileMove(strInFullPathSource, strInFullPathDest, "", intInNoOfTries, false, false) != 0;
                         if (isBusy)
                         {
                             if (backup != null)
@@ -496,7 +495,7 @@ namespace RalsaVia.Utilities.Common
                 }
                 Thread.Sleep(100);
                 string file = Path.Combine(folderIn, DateTime.Now.ToString("yyyyMMddHHmmssfff") + "Athena.tmp");
-                sr = new System.IO.StreamWriter(Path.Combine(file), false);
+                sr = new System.IO.StreamWriter(file, false);
                 sr.WriteLine(file);
                 sr.Close();
                 Thread.Sleep(100);

@@ -56,7 +56,6 @@ namespace RalsaVia.Utilities.Common
                 bool spared = false;
                 ReplaceEXEExtension(ref procName);
 
-                Process p = Process.GetCurrentProcess();
                 Process[] ProcessList = Process.GetProcessesByName(procName);
 
 
