@@ -114,11 +114,11 @@ Partial Public Class Monitor
     End Function
 
     ''' <summary>
-    ''' Returns the first row, from the top index down, whose text equals Index. Rows scrolled above
+    ''' Returns the first row, from the top index down, whose text equals text. Rows scrolled above
     ''' the top index are never matched, and an empty ListInfo is returned on no match or on any
     ''' error.
     ''' </summary>
-    Private Function FindListBoxItemByText(ByVal Control As Integer, ByVal Index As String) As ListInfo
+    Private Function FindListBoxItemByText(ByVal Control As Integer, ByVal text As String) As ListInfo
         Dim ListItem As New ListInfo()
 
         Try
@@ -134,13 +134,12 @@ Partial Public Class Monitor
                 Dim y As Integer = a_Window.Y
                 Dim h As Integer = SendMessageA(Control, &H1A1, 0, 0) : If h = 0 Then h = 13
 
-                Dim TS As Date = Now
                 Dim start As Integer = SendMessageA(Control, &H18E, 0, 0)
                 For i = start To count - 1
                     Dim a_ListItem As ListInfo = ReadListItemText(Control, a_MemoryAllocation, i)
                     a_ListItem.Bounds2 = New Rectangle(a_Window.X, y, a_Window.Width, h)
 
-                    If a_ListItem.Name = Index Then
+                    If a_ListItem.Name = text Then
                         ListItem = a_ListItem
                         Exit For
                     End If
@@ -222,7 +221,7 @@ Partial Public Class Monitor
     ''' <summary>
     ''' This matches on exact text among the visible items only, and the first match wins.
     ''' </summary>
-    Private Function FindTreeItemByText(ByVal Control As Integer, ByVal index As String) As OutlineItemInfo
+    Private Function FindTreeItemByText(ByVal Control As Integer, ByVal text As String) As OutlineItemInfo
         Dim TreeItem As New OutlineItemInfo()
 
         Try
@@ -237,7 +236,7 @@ Partial Public Class Monitor
                     If a_MemoryAllocation.Erase Then
                         Dim a_TreeItem As OutlineItemInfo = ReadTreeItem(Control, a_MemoryAllocation, hItem)
 
-                        If a_TreeItem.Name = index Then
+                        If a_TreeItem.Name = text Then
                             TreeItem = a_TreeItem
                             Exit Do
                         End If
@@ -344,10 +343,10 @@ Partial Public Class Monitor
     End Function
 
     ''' <summary>
-    ''' The tab count is re-read when the loop starts, and the first tab whose caption equals Index
+    ''' The tab count is re-read when the loop starts, and the first tab whose caption equals text
     ''' is returned.
     ''' </summary>
-    Private Function FindTabItemByText(ByVal Control As Integer, ByVal Index As String) As PageTabInfo
+    Private Function FindTabItemByText(ByVal Control As Integer, ByVal text As String) As PageTabInfo
         Dim TabItem As New PageTabInfo()
 
         Try
@@ -361,7 +360,7 @@ Partial Public Class Monitor
                     If a_MemoryAllocation.Erase Then
                         Dim a_TabItem As PageTabInfo = ReadTabItem(Control, a_MemoryAllocation, i)
 
-                        If a_TabItem.Name = Index Then
+                        If a_TabItem.Name = text Then
                             TabItem = a_TabItem
                             Exit For
                         End If
@@ -522,7 +521,7 @@ Partial Public Class Monitor
     ''' Works like FindComboItemAt, but probes 1 pixel away and accepts a probed window only if its
     ''' edge touches the list.
     ''' </summary>
-    Private Function FindComboItemByText(ByVal Control As Integer, ByVal Index As String) As ComboBoxInfo
+    Private Function FindComboItemByText(ByVal Control As Integer, ByVal text As String) As ComboBoxInfo
         Dim ComboItem As New ComboBoxInfo()
 
         Try
@@ -597,7 +596,7 @@ Partial Public Class Monitor
                                 Dim a_ComboItem As ComboBoxInfo = ReadComboItem(Control, a_MemoryAllocation, i)
                                 a_ComboItem.Bounds2 = New Rectangle(CBRect.X, y, CBRect.Width, h)
 
-                                If a_ComboItem.Name = Index Then
+                                If a_ComboItem.Name = text Then
                                     ComboItem = a_ComboItem
                                     Exit For
                                 End If
