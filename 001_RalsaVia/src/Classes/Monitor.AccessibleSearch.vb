@@ -15,7 +15,6 @@ Partial Public Class Monitor
     Private Function GetRectFromObject(ByVal a As Object, ByVal w As WindowInformation, ByVal w2 As WindowInformation, ByRef StackIndex As Integer, ByRef FirstNonEmptyRect As Rectangle, Optional ByVal p As Accessibility.IAccessible = Nothing) As Rectangle
         If w.ControlName = "Italic" Then
         End If
-        Dim ret As Rectangle
         Dim sp As String = ""
         Dim FirstRect As Rectangle = Nothing
         Try
@@ -109,8 +108,7 @@ Partial Public Class Monitor
                             ' Chrome. Any exception in the retry yields FirstRect.
                             If Not a1 Is Nothing AndAlso Not IsRoleCompatible(w3.Role, CInt(c.Role)) AndAlso w.ProccessName <> "chrome.exe" Then
                                 Try
-                                    ret = GetRectFromObject(a1, w, w2, StackIndex, FirstNonEmptyRect, CType(obj, Accessibility.IAccessible))
-                                    Return ret
+                                    Return GetRectFromObject(a1, w, w2, StackIndex, FirstNonEmptyRect, CType(obj, Accessibility.IAccessible))
                                 Catch ex As Exception
                                     Return FirstRect
                                 End Try
